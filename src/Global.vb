@@ -164,7 +164,7 @@ label3: If sqlcmd_path = "" Then sqlcmd_path = "SQLCMD.EXE not found."
     If bytesToDecrypt.Count > Len(tmpString) Then tmpString = tmpString & cipherString 'Always add at least one char to be cut off at the end of the string
 
     bytesKey = StrToByteArray(tmpString)
-    ReDim bytesDecrypted(bytesToDecrypt.Count())
+    ReDim bytesDecrypted(bytesToDecrypt.Count() - 2)
 
     For i = 0 To bytesToDecrypt.Count() - 2 'Discart the trailing \0 character at the end of the string
       Try
