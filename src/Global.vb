@@ -13,15 +13,12 @@ Module [Global]
   Friend Const Cipher As String = "YOUR_CIPHER_KEY"
 
   Public Function ServerList(ByVal filename As String, ByVal arguments As String) As List(Of String)
-    Dim sqlProcess As New Process
     Dim servers As List(Of String)
     Dim result As String
-    Dim querySum As IEnumerable(Of String)
 
     result = RunProcessWithOutput(filename, arguments).Replace(" ", "").Replace(ControlChars.CrLf, "|").Replace("||", "").Replace("|Servers:|", "")
     servers = result.Split("|").ToList()
-    querySum = servers.Where(Function(s) Not s.Contains("Servers:")).Select(Function(s) s)
-    Return querySum.ToList()
+    Return servers.Where(Function(s) Not s.Contains("Servers:")).ToList()
   End Function
 
   Public Function DriverList() As List(Of String)
@@ -80,13 +77,12 @@ Module [Global]
       p.StartInfo.UseShellExecute = True
       p.Start()
       p.WaitForExit()
-      Dim x = p.ExitCode
-      If (x = 1602) Then result = "The operation was canceled by the user"
+      If (p.ExitCode = 1602) Then result = "The operation was canceled by the user"
       p.Close()
     Catch ex As Exception
       result = ex.Message
     End Try
-    Return result.ToString
+    Return result
   End Function
 
   Public Function GetSqlCmdPath() As String
