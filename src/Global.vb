@@ -39,10 +39,10 @@ Module [Global]
     Dim startString As String
 
     If (password = "") Then
-      startString = String.Format("-S {0} {1} -i {3}{2}{3} -h -1 -W", server, "", AppDomain.CurrentDomain.BaseDirectory + scriptFile, Chr(34))
+      startString = String.Format("-S {0} {1} -i {3}{2}{3} -h -1 -W", server, "", AppDomain.CurrentDomain.BaseDirectory + scriptFile, ControlChars.Quote)
     Else
       Dim quotedPassword As String = Regex.Replace(Regex.Replace(password, "(\\*)""", "$1$1\"""), "(\\+)$", "$1$1")
-      startString = String.Format("-S {0} {1} -i {3}{2}{3} -h -1 -W", server, String.Format("-U sa -P {1}{0}{1}", quotedPassword, Chr(34)), AppDomain.CurrentDomain.BaseDirectory + scriptFile, Chr(34))
+      startString = String.Format("-S {0} {1} -i {3}{2}{3} -h -1 -W", server, String.Format("-U sa -P {1}{0}{1}", quotedPassword, ControlChars.Quote), AppDomain.CurrentDomain.BaseDirectory + scriptFile, ControlChars.Quote)
     End If
     Return RunProcessWithOutput(sqlCmdPath, startString)
   End Function
