@@ -109,18 +109,18 @@ Module [Global]
               result = My.Computer.FileSystem.GetFiles(sdk_folder, FileIO.SearchOption.SearchAllSubDirectories, {"sqlcmd.exe"})
               If result.Count = 1 Then
                 sqlcmd_path = result.First
-                GoTo label1
+                GoTo DriveSearched
               End If
             Catch ex As Exception
               'Do nothing
             End Try
           Next
         End If
-label1: If sqlcmd_path <> "" Then GoTo label2
+DriveSearched: If sqlcmd_path <> "" Then GoTo ProgramFolderSearched
       Next
-label2: If sqlcmd_path <> "" Then GoTo label3
+ProgramFolderSearched: If sqlcmd_path <> "" Then GoTo SearchDone
     Next
-label3: If sqlcmd_path = "" Then sqlcmd_path = "SQLCMD.EXE not found."
+SearchDone: If sqlcmd_path = "" Then sqlcmd_path = "SQLCMD.EXE not found."
 
     Return sqlcmd_path
   End Function
