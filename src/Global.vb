@@ -162,7 +162,7 @@ SearchDone: If sqlcmd_path = "" Then sqlcmd_path = "SQLCMD.EXE not found."
     bytesKey = StrToByteArray(tmpString)
     ReDim bytesDecrypted(bytesToDecrypt.Count() - 2)
 
-    For i = 0 To bytesToDecrypt.Count() - 2 'Discart the trailing \0 character at the end of the string
+    For i = 0 To bytesToDecrypt.Count() - 2 'Discard the trailing \0 character at the end of the string
       Try
         bytesDecrypted(i) = CByte((bytesToDecrypt(i) - bytesKey(i)) Mod 255)
       Catch ex As Exception
